@@ -73,6 +73,7 @@ Public Class frmEntrada
         CajaComunOpen.CheckFileExists = True
         CajaComunOpen.CheckPathExists = True
         CajaComunOpen.Filter = "Archivos de texto (*.mcr)|*.mcr|Todos los archivos (*.*)|*.*"
+        CajaComunOpen.FileName = ""                                           ' Cancelar no devuelve el fichero anterior
         CajaComunOpen.ShowDialog()
         NombreBaseDatos = CajaComunOpen.FileName
         tbEntrada.Text = NombreBaseDatos

@@ -85,6 +85,10 @@ Public Class frmEntradaTests
                           "IT", "IT60X0542811101000000123456", "BPMOITM1XXX", "", "", "", "", "", "", "", "", "",
                           "3", "mario@example.com", ""}, textos(1))
             Assert.Equal(2, textos.Count)
+
+            ' Cancel in the dialog does not open the previous file again.
+            Pulsar(ventana, "Image1")
+            Assert.Equal("", ventana.NombreBaseDatos)
         End Using
     End Sub
 
