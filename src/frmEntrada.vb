@@ -494,13 +494,15 @@ Public Class frmEntrada
         Dim i As Integer
 
         nCanOut = FreeFile()
-        FileOpen(nCanOut, sFilOut, OpenMode.Output)
-
-        If Err.Number <> 0 Then                         ' Error al abrir el fichero de salida
-            MsgBox("Error al abrir el fichero " & sFilOut)
-            FileClose(nCanOut)
-            GoTo Salir_boton
-        End If
+        Try
+            FileOpen(nCanOut, sFilOut, OpenMode.Output)
+        Catch
+            If Err.Number <> 0 Then                         ' Error al abrir el fichero de salida
+                MsgBox("Error al abrir el fichero " & sFilOut)
+                FileClose(nCanOut)
+                GoTo Salir_boton
+            End If
+        End Try
 
         objListView = ListView1.Items
 

@@ -12,19 +12,19 @@ Public Class frmEntradaTests
     ' opens: the file dialog, after setting archivo as its file name unless it is Nothing (that
     ' is Cancel), and the message boxes.
     Private Shared Sub Pulsar(ventana As frmEntrada, control As String, Optional archivo As String = Nothing)
-        Dim reloj As New Timer With {.Interval = 200}
-        AddHandler reloj.Tick,
-            Sub()
-                For Each abierta As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    If abierta IsNot ventana Then
-                        If archivo IsNot Nothing Then ventana.CajaComunOpen.FileName = archivo
-                        abierta.Close()
-                    End If
-                Next
-            End Sub
-        reloj.Start()
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ventana.Controls(control), {EventArgs.Empty})
-        reloj.Dispose()
+        Using reloj As New Timer With {.Interval = 200}
+            AddHandler reloj.Tick,
+                Sub()
+                    For Each abierta As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                        If abierta IsNot ventana Then
+                            If archivo IsNot Nothing Then ventana.CajaComunOpen.FileName = archivo
+                            abierta.Close()
+                        End If
+                    Next
+                End Sub
+            reloj.Start()
+            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ventana.Controls(control), {EventArgs.Empty})
+        End Using
     End Sub
 
     Private Shared Function Filas(ventana As frmEntrada) As ListView.ListViewItemCollection
@@ -96,6 +96,8 @@ Public Class frmEntradaTests
     Sub ExportarEscribeUnaLineaFijaPorFila()
         Using ventana As New frmEntrada
             ventana.Show()
+            ' Before any database is open the button only reports that it cannot write the file.
+            Pulsar(ventana, "Button1")
             Dim datos = AbrirEjemplo(ventana)
             Pulsar(ventana, "Button1")
 
