@@ -563,10 +563,12 @@ Public Class frmEntrada
                         swit(i) = Mid(swit(i), 1, 11)
                         cuen(i) = cuen(i) & Space(100)
                         cuen(i) = Mid(cuen(i), 1, 34)
+                        pais(i) = pais(i) & Space(100)
+                        pais(i) = Mid(pais(i), 1, 2)
                         ' Each account block is 100 characters: country name 40, blank, ISO code 2
                         ' plus 11 blanks filling the 12-character column and its separator,
-                        ' account 34, blank, SWIFT 11. The ISO code must be exactly two characters
-                        ' to keep the block aligned.
+                        ' account 34, blank, SWIFT 11. The ISO code is padded to two characters,
+                        ' blank when the SWIFT is short, to keep the block aligned.
                         cuen(i) = xpai & " " & pais(i) & "           " & cuen(i) & " " & swit(i)
                     Else
                         ' A missing account gets a blank block of the same 100 characters (40 + 14

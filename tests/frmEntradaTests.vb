@@ -82,7 +82,7 @@ Public Class frmEntradaTests
                           "ES", "ES9121000418450200051332", "CAIXESBBXXX", "ZZ", "GB29NWBK60161331926819", "NWBKZZ2LXXX",
                           "1", "", "anne@example.com"}, textos(0))
             Assert.Equal({"", "", "B001", "Rossi Mario", "Via Roma 1", "00100", "Roma",
-                          "IT", "IT60X0542811101000000123456", "BPMOITM1XXX", "", "", "", "", "", "", "", "", "",
+                          "IT", "IT60X0542811101000000123456", "BPMOITM1XXX", "", "CH9300762011623852957", "", "", "", "", "", "", "",
                           "3", "mario@example.com", ""}, textos(1))
             Assert.Equal(2, textos.Count)
 
@@ -111,7 +111,9 @@ Public Class frmEntradaTests
                          lineas(2).Substring(208, 100))
             Assert.Equal("Nulo".PadRight(40) & " ZZ", lineas(2).Substring(511, 43))
             Assert.EndsWith("A002        ET ", lineas(2))
-            Assert.Equal(Space(100), lineas(3).Substring(309, 100))
+            ' An account with no SWIFT keeps its 100-character block, with a blank country code.
+            Assert.Equal("Nulo".PadRight(40) & Space(14) & "CH9300762011623852957".PadRight(34) & Space(12), lineas(3).Substring(309, 100))
+            Assert.Equal(Space(100), lineas(3).Substring(410, 100))
             Assert.EndsWith("B001        IT ", lineas(3))
         End Using
     End Sub
