@@ -454,6 +454,7 @@ Public Class frmEntrada
         End If
         ' Create connection object.
         Dim newConnection As OleDbConnection = New OleDbConnection(CadenaConexion)
+        If dbConnection IsNot Nothing Then dbConnection.Close() ' Cierra la base abierta antes
         Try
             dbConnection = New OleDbConnection(CadenaConexion)
             dbConnection.Open()

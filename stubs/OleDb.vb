@@ -22,6 +22,10 @@ Namespace Global.System.Data.OleDb
         Public Sub Open()
             Conexion.Open()
         End Sub
+
+        Public Sub Close()
+            Conexion.Close()
+        End Sub
     End Class
 
     Public Class OleDbDataAdapter
