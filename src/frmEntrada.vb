@@ -450,11 +450,8 @@ Public Class frmEntrada
 
 
     Sub ConectarBD()
-        If My.Computer.FileSystem.FileExists(siAbierta) Then
-        End If
-        ' Create connection object.
-        Dim newConnection As OleDbConnection = New OleDbConnection(CadenaConexion)
         If dbConnection IsNot Nothing Then dbConnection.Close() ' Cierra la base abierta antes
+        ' Create connection object.
         Try
             dbConnection = New OleDbConnection(CadenaConexion)
             dbConnection.Open()
