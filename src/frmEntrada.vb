@@ -444,8 +444,6 @@ Public Class frmEntrada
         ema1 = Mid(TabLib(iLee), 130, 63)
         ema2 = Mid(TabLib(iLee), 194, 63)
 
-        Exit Sub
-
     End Sub
 
 
@@ -894,8 +892,6 @@ Salir_boton:
 
         ' Unknown codes give "Nulo", padded to the same 40 characters.
         Carga_Paises = "Nulo" & Space(36)
-
-        Exit Function
 
     End Function
 
