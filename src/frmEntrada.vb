@@ -897,38 +897,38 @@ Salir_boton:
 
     Function DigitoControlIBAN(ByVal NroCta As String) As String
 
-        Dim CtaC As Long ' Cuenta (Entidad + Oficina + DC)
+        Dim Resto4 As Long
 
-        Dim ICC As Long
-        Dim IBAN As Long
-        Dim dcCuenta As Long
+        Dim Resto1 As Long
+        Dim Resto2 As Long
+        Dim Resto3 As Long
 
         Dim DigitoControl, CadenaOri As String
 
-        Dim Entidad, Oficina, dc, Cuenta As String
+        Dim Bloque1, Bloque2, Bloque3, Bloque4 As String
 
         ' The input is extended with six fixed digits and split at positions 1-9, 10-16, 17-23 and
         ' 24-29; anything beyond 29 characters is ignored.
         CadenaOri = NroCta & "142800"
 
-        Entidad = Mid$(CadenaOri, 1, 9)
-        Oficina = Mid$(CadenaOri, 10, 7)
-        dc = Mid$(CadenaOri, 17, 7)
-        Cuenta = Mid$(CadenaOri, 24, 6)
+        Bloque1 = Mid$(CadenaOri, 1, 9)
+        Bloque2 = Mid$(CadenaOri, 10, 7)
+        Bloque3 = Mid$(CadenaOri, 17, 7)
+        Bloque4 = Mid$(CadenaOri, 24, 6)
 
         ' se procede al calculo del mod 97 en 3 bloques sucesivos
 
-        ICC = Val(Entidad) Mod 97
+        Resto1 = Val(Bloque1) Mod 97
         ' Each block is prefixed with the previous remainder (at most two digits), so every number
         ' stays within nine digits while the last remainder equals the mod 97 of the whole string.
         ' Val skips blanks and stops at other non-numeric characters.
-        IBAN = Val(Format$(ICC, "") & Oficina) Mod 97
-        dcCuenta = Val(Format$(IBAN, "") & dc) Mod 97
-        CtaC = Val(Format$(dcCuenta, "") & Cuenta) Mod 97
+        Resto2 = Val(Format$(Resto1, "") & Bloque2) Mod 97
+        Resto3 = Val(Format$(Resto2, "") & Bloque3) Mod 97
+        Resto4 = Val(Format$(Resto3, "") & Bloque4) Mod 97
 
         ' Remainders 0-96 give 98 down to 2; one-digit results are padded, e.g. remainder 91 gives
         ' "07".
-        DigitoControl = Format$(98 - CtaC, "")
+        DigitoControl = Format$(98 - Resto4, "")
 
         If Len(Trim$(DigitoControl)) = 1 Then
             DigitoControl = "0" & DigitoControl
